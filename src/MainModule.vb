@@ -471,5 +471,16 @@ Module MainModule
             Function Compare(<[In](), MarshalAs(UnmanagedType.Interface)> ByVal psi As IShellItem, <[In]()> ByVal hint As UInteger, ByRef piOrder As Integer) As UInteger
         End Interface
 #End Region
+
+#Region "Classes"
+        ''' <summary>
+        ''' The shell's File Open dialog (CLSID_FileOpenDialog); New makes it through COM.
+        ''' </summary>
+        <ComImport()>
+        <Guid("DC1C5A9C-E88A-4DDE-A5A1-60F82A20AEF7")>
+        <ClassInterface(ClassInterfaceType.None)>
+        Friend Class FileOpenDialogRCW
+        End Class
+#End Region
     End Class
 End Module
