@@ -77,8 +77,6 @@ Module Program
                             Execute(pg, Encoding.Unicode.GetString(message, skip, message.Length - skip), New List(Of NpgsqlParameter), w)
                         Case 3
                             ExecuteRpc(pg, message, w)
-                        Case 6 ' attention: the request has already been answered
-                            WriteDone(w, &H20, 0)
                         Case Else
                             WriteError(w, 50000, 16, $"TDS message type {type} is not supported.")
                             WriteDone(w, 2, 0)
@@ -205,19 +203,13 @@ Module Program
             r.ReadByte()
             Dim value As Object
             Select Case r.ReadByte()
-                Case &HE7, &HEF ' nvarchar, nchar
+                Case &HE7 ' nvarchar
                     Dim maxLength = r.ReadUInt16()
                     r.ReadBytes(5)
                     value = If(maxLength = &HFFFF, ReadPlp(r), ReadUs(r))
-                Case &H26 ' intn
+                Case &H26 ' int: its size (4), then the value's length (0 for NULL) and the value
                     r.ReadByte()
-                    Select Case r.ReadByte()
-                        Case 0 : value = DBNull.Value
-                        Case 1 : value = CInt(r.ReadByte())
-                        Case 2 : value = CInt(r.ReadInt16())
-                        Case 4 : value = r.ReadInt32()
-                        Case Else : value = r.ReadInt64()
-                    End Select
+                    value = If(r.ReadByte() = 0, DBNull.Value, CObj(r.ReadInt32()))
                 Case Else
                     WriteError(w, 50000, 16, $"The type of parameter {name} is not supported.")
                     WriteDone(w, 2, 0)
@@ -284,8 +276,8 @@ Module Program
                             End Sub)
     End Sub
 
-    ' DONE: status (0x10 when the row count counts, 0x02 after an error, 0x20 for attention), the
-    ' current command and the row count.
+    ' DONE: status (0x10 when the row count counts, 0x02 after an error), the current command and
+    ' the row count.
     Private Sub WriteDone(w As BinaryWriter, status As UShort, rows As Long)
         w.Write(CByte(&HFD))
         w.Write(status)
