@@ -56,8 +56,8 @@ Module Program
         Try
             Using client
                 Dim stream = client.GetStream()
+                Dim type As Byte
                 Do
-                    Dim type As Byte
                     Dim message = ReadMessage(stream, type)
                     If message Is Nothing Then Exit Do
                     Dim reply As New MemoryStream()
@@ -68,10 +68,6 @@ Module Program
                                                 16, 0, 3, &HE8, 0, 0, 2, 0, 0})
                         Case &H10
                             pg = Login(message, w)
-                            If pg Is Nothing Then
-                                SendMessage(stream, reply.ToArray())
-                                Exit Do
-                            End If
                         Case 1 ' SQL batch, after ALL_HEADERS
                             Dim skip = BitConverter.ToInt32(message, 0)
                             Execute(pg, Encoding.Unicode.GetString(message, skip, message.Length - skip), New List(Of NpgsqlParameter), w)
@@ -79,10 +75,9 @@ Module Program
                             ExecuteRpc(pg, message, w)
                         Case Else
                             WriteError(w, 50000, 16, $"TDS message type {type} is not supported.")
-                            WriteDone(w, 2, 0)
                     End Select
                     SendMessage(stream, reply.ToArray())
-                Loop
+                Loop Until type = &H10 AndAlso pg Is Nothing ' a failed login ends the connection
             End Using
         Catch ex As Exception
             Console.Error.WriteLine(ex.Message)
@@ -150,7 +145,6 @@ Module Program
             Console.Error.WriteLine(ex.Message)
             pg.Dispose()
             WriteError(w, 18456, 14, $"Login failed for user '{user}'.")
-            WriteDone(w, 2, 0)
             Return Nothing
         End Try
         ' SQL Server matches database names without regard to case; PostgreSQL folds them to lower case.
@@ -161,7 +155,6 @@ Module Program
                 If found Is Nothing Then
                     pg.Dispose()
                     WriteError(w, 4060, 11, $"Cannot open database ""{database}"" requested by the login. The login failed.")
-                    WriteDone(w, 2, 0)
                     Return Nothing
                 End If
                 pg.ChangeDatabase(found)
@@ -193,7 +186,6 @@ Module Program
         Dim procedure = If(nameLength = &HFFFF, CStr(r.ReadUInt16()), New String(r.ReadChars(nameLength)))
         If procedure <> "10" AndAlso Not procedure.Equals("sp_executesql", StringComparison.OrdinalIgnoreCase) Then
             WriteError(w, 2812, 16, $"Could not find stored procedure '{procedure}'.")
-            WriteDone(w, 2, 0)
             Return
         End If
         r.ReadUInt16()
@@ -212,7 +204,6 @@ Module Program
                     value = If(r.ReadByte() = 0, DBNull.Value, CObj(r.ReadInt32()))
                 Case Else
                     WriteError(w, 50000, 16, $"The type of parameter {name} is not supported.")
-                    WriteDone(w, 2, 0)
                     Return
             End Select
             values.Add(New NpgsqlParameter(name.TrimStart("@"c), value))
@@ -246,7 +237,6 @@ Module Program
             End Using
         Catch ex As Exception
             WriteError(w, 50000, 16, ex.Message)
-            WriteDone(w, 2, 0)
         End Try
     End Sub
 
@@ -263,6 +253,7 @@ Module Program
         w.Write(Encoding.Unicode.GetBytes(text))
     End Sub
 
+    ' An ERROR token, then the DONE that ends the failed request.
     Private Sub WriteError(w As BinaryWriter, number As Integer, severity As Byte, text As String)
         WriteToken(w, &HAA, Sub(t)
                                 t.Write(number)
@@ -274,6 +265,7 @@ Module Program
                                 WriteBVarChar(t, "")
                                 t.Write(1)
                             End Sub)
+        WriteDone(w, 2, 0)
     End Sub
 
     ' DONE: status (0x10 when the row count counts, 0x02 after an error), the current command and
