@@ -385,6 +385,7 @@ Public Class Form1
         End If
         lblStatus.Text = "Creating new connection files..."
         Me.Update()
+        Dim filesFailed As Boolean = False
 
         If Not chkProCal.Checked = False Then
 
@@ -395,6 +396,7 @@ Public Class Form1
                 System.IO.File.WriteAllText("C:/ProCal/Connection Settings/SQLUser.dat", RndCrypt(txtUserName.Text, "SQLUserName"))
                 System.IO.File.WriteAllText("C:/ProCal/Connection Settings/SQLServer.dat", RndCrypt(cmbSQlServers.Text, "SQLServerAddress"))
             Catch ex As Exception
+                filesFailed = True
                 MsgBox("Could not create connection setting files in Connection Settings folder")
             End Try
 
@@ -405,6 +407,7 @@ Public Class Form1
                 System.IO.File.WriteAllText("C:/ProCal/Certificates/SQLUser.dat", RndCrypt(txtUserName.Text, "SQLUserName"))
                 System.IO.File.WriteAllText("C:/ProCal/Certificates/SQLServer.dat", RndCrypt(cmbSQlServers.Text, "SQLServerAddress"))
             Catch ex As Exception
+                filesFailed = True
                 MsgBox("Could not create connection setting files in ProCal Certificates folder")
             End Try
 
@@ -415,6 +418,7 @@ Public Class Form1
                 System.IO.File.WriteAllText("C:/ProCal/Programs/SQLUser.dat", RndCrypt(txtUserName.Text, "SQLUserName"))
                 System.IO.File.WriteAllText("C:/ProCal/Programs/SQLServer.dat", RndCrypt(cmbSQlServers.Text, "SQLServerAddress"))
             Catch ex As Exception
+                filesFailed = True
                 MsgBox("Could not create connection setting files in ProCal Programs folder")
             End Try
 
@@ -428,6 +432,7 @@ Public Class Form1
                 System.IO.File.WriteAllText("C:/ProCal-Track/SQLUser.dat", RndCrypt(txtUserName.Text, "SQLUserName"))
                 System.IO.File.WriteAllText("C:/ProCal-Track/SQLServer.dat", RndCrypt(cmbSQlServers.Text, "SQLServerAddress"))
             Catch ex As Exception
+                filesFailed = True
                 MsgBox("Could not create connection setting files in ProCal-Track folder")
             End Try
         End If
@@ -439,10 +444,15 @@ Public Class Form1
                 System.IO.File.WriteAllText("C:/ProSales/SQLUser.dat", RndCrypt(txtUserName.Text, "SQLUserName"))
                 System.IO.File.WriteAllText("C:/ProSales/SQLServer.dat", RndCrypt(cmbSQlServers.Text, "SQLServerAddress"))
             Catch ex As Exception
+                filesFailed = True
                 MsgBox("Could not create connection setting files in ProSales folder")
             End Try
         End If
-        lblStatus.Text = "Connection files created successfully"
+        If filesFailed Then
+            lblStatus.Text = "Could not create all connection files"
+        Else
+            lblStatus.Text = "Connection files created successfully"
+        End If
         Me.Update()
 
 

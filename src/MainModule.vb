@@ -172,9 +172,8 @@ Module MainModule
                     Catch ex As Exception
                         createTable = False
                         ' The log name has minute resolution (errorLog_MM_dd_yyyy_HH_mm.txt).
-                        ' WriteAllText replaces the file, so a second failure in the same minute
-                        ' overwrites the first.
-                        IO.File.WriteAllText(My.Computer.FileSystem.CurrentDirectory.ToString + "\errorLog_" + DateTime.Now.ToString("MM_dd_yyyy_HH_mm") + ".txt", creationtext + vbCrLf + ex.ToString)
+                        ' AppendAllText adds to the file, so failures in the same minute share it.
+                        IO.File.AppendAllText(My.Computer.FileSystem.CurrentDirectory.ToString + "\errorLog_" + DateTime.Now.ToString("MM_dd_yyyy_HH_mm") + ".txt", creationtext + vbCrLf + ex.ToString)
                     End Try
                 End Using
             End If
@@ -226,7 +225,7 @@ Module MainModule
                     SaveLabInfo = True
                 Catch ex As Exception
                     SaveLabInfo = False
-                    IO.File.WriteAllText(My.Computer.FileSystem.CurrentDirectory.ToString + "\errorLog_" + DateTime.Now.ToString("MM_dd_yyyy_HH_mm") + ".txt", addsql + vbCrLf + ex.ToString)
+                    IO.File.AppendAllText(My.Computer.FileSystem.CurrentDirectory.ToString + "\errorLog_" + DateTime.Now.ToString("MM_dd_yyyy_HH_mm") + ".txt", addsql + vbCrLf + ex.ToString)
                 End Try
             End Using
             System.Threading.Thread.Sleep(1000)
@@ -396,9 +395,10 @@ Module MainModule
 
 #Region "Methods"
         ''' <summary>
-        ''' PreserveSig:=False turns a failing HRESULT from this call into an exception.
+        ''' PreserveSig:=True returns the HRESULT, so a folder that does not exist gives a failure
+        ''' code for the S_OK checks instead of an exception.
         ''' </summary>
-        <DllImport("shell32.dll", EntryPoint:="SHCreateItemFromParsingName", CharSet:=CharSet.Unicode, PreserveSig:=False)>
+        <DllImport("shell32.dll", EntryPoint:="SHCreateItemFromParsingName", CharSet:=CharSet.Unicode, PreserveSig:=True)>
         Public Shared Function SHCreateItemFromParsingName(<MarshalAs(UnmanagedType.LPWStr)> ByVal pszPath As String, ByVal pbc As IntPtr, <MarshalAs(UnmanagedType.LPStruct)> ByVal riid As Guid, <MarshalAs(UnmanagedType.Interface, IidParameterIndex:=2)> ByRef ppv As IShellItem) As Integer
         End Function
 #End Region
