@@ -77,7 +77,7 @@ Public Class Form1
         Next
     End Sub
 
-    Private Sub Button1_Click(sender As Object, e As EventArgs) Handles btnFindServers.Click
+    Private Sub btnFindServers_Click(sender As Object, e As EventArgs) Handles btnFindServers.Click
         cmbSQlServers.Items.Clear()
         Cursor = Cursors.WaitCursor
         Dim tempText As String = Me.Text.ToString()
@@ -95,7 +95,7 @@ Public Class Form1
     End Sub
 
 
-    Private Sub ComboBox1_SelectedIndexChanged(sender As Object, e As EventArgs) Handles cmbSQlServers.SelectedIndexChanged
+    Private Sub cmbSQlServers_SelectedIndexChanged(sender As Object, e As EventArgs) Handles cmbSQlServers.SelectedIndexChanged
 
     End Sub
 
@@ -457,7 +457,7 @@ Public Class Form1
 
 
     End Sub
-    Private Sub ComboBox1_KeyPress(sender As Object, e As KeyPressEventArgs) Handles cmbSQlServers.KeyPress
+    Private Sub cmbSQlServers_KeyPress(sender As Object, e As KeyPressEventArgs) Handles cmbSQlServers.KeyPress
 
         If e.KeyChar = Chr(13) Then
             btnSelectSQL.PerformClick()
