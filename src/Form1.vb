@@ -80,7 +80,7 @@ Public Class Form1
     Private Sub btnFindServers_Click(sender As Object, e As EventArgs) Handles btnFindServers.Click
         cmbSQlServers.Items.Clear()
         Cursor = Cursors.WaitCursor
-        Dim tempText As String = Me.Text.ToString()
+        Dim tempText As String = Me.Text
         Me.Text = "Searching for SQL Servers"
         Me.Update()
         getInstances()
@@ -494,8 +494,7 @@ Public Class Form1
     End Function
 
     Private Sub SelectSQLBut_Click(sender As Object, e As EventArgs) Handles btnSelectSQL.Click
-        Dim ServerNameStr As String = cmbSQlServers.Text.ToString()
-        Dim SQLServerDetails As String() = Split(ServerNameStr, "\")
+        Dim SQLServerDetails As String() = Split(cmbSQlServers.Text, "\")
 
         lblServerName.Text = SQLServerDetails(0)
 

@@ -18,7 +18,7 @@ Module MainModule
                 ' The path is built from the current directory, not the executable's folder. If
                 ' the process starts elsewhere, every lookup misses and the function quietly
                 ' returns True.
-                creationscript += My.Computer.FileSystem.CurrentDirectory.ToString + "\CreationScripts\create_calibrations.dat"
+                creationscript += My.Computer.FileSystem.CurrentDirectory + "\CreationScripts\create_calibrations.dat"
                 If File.Exists(creationscript) Then
                     Using reader As New StreamReader(creationscript)
                         ' The whole file is sent as one command, so it must be a single batch. GO
@@ -27,112 +27,112 @@ Module MainModule
                     End Using
                 End If
             Case "Instruments"
-                creationscript += My.Computer.FileSystem.CurrentDirectory.ToString + "\CreationScripts\create_instruments.dat"
+                creationscript += My.Computer.FileSystem.CurrentDirectory + "\CreationScripts\create_instruments.dat"
                 If File.Exists(creationscript) Then
                     Using reader As New StreamReader(creationscript)
                         autogenTable = createTable(reader.ReadToEnd())
                     End Using
                 End If
             Case "Additional Data"
-                creationscript += My.Computer.FileSystem.CurrentDirectory.ToString + "\CreationScripts\create_additionaldata.dat"
+                creationscript += My.Computer.FileSystem.CurrentDirectory + "\CreationScripts\create_additionaldata.dat"
                 If File.Exists(creationscript) Then
                     Using reader As New StreamReader(creationscript)
                         autogenTable = createTable(reader.ReadToEnd())
                     End Using
                 End If
             Case "Results"
-                creationscript += My.Computer.FileSystem.CurrentDirectory.ToString + "\CreationScripts\create_results.dat"
+                creationscript += My.Computer.FileSystem.CurrentDirectory + "\CreationScripts\create_results.dat"
                 If File.Exists(creationscript) Then
                     Using reader As New StreamReader(creationscript)
                         autogenTable = createTable(reader.ReadToEnd())
                     End Using
                 End If
             Case "Holding Results"
-                creationscript += My.Computer.FileSystem.CurrentDirectory.ToString + "\CreationScripts\create_holdingresults.dat"
+                creationscript += My.Computer.FileSystem.CurrentDirectory + "\CreationScripts\create_holdingresults.dat"
                 If File.Exists(creationscript) Then
                     Using reader As New StreamReader(creationscript)
                         autogenTable = createTable(reader.ReadToEnd())
                     End Using
                 End If
             Case "Contacts"
-                creationscript += My.Computer.FileSystem.CurrentDirectory.ToString + "\CreationScripts\create_contacts.dat"
+                creationscript += My.Computer.FileSystem.CurrentDirectory + "\CreationScripts\create_contacts.dat"
                 If File.Exists(creationscript) Then
                     Using reader As New StreamReader(creationscript)
                         autogenTable = createTable(reader.ReadToEnd())
                     End Using
                 End If
             Case "Email History"
-                creationscript += My.Computer.FileSystem.CurrentDirectory.ToString + "\CreationScripts\create_emailhistory.dat"
+                creationscript += My.Computer.FileSystem.CurrentDirectory + "\CreationScripts\create_emailhistory.dat"
                 If File.Exists(creationscript) Then
                     Using reader As New StreamReader(creationscript)
                         autogenTable = createTable(reader.ReadToEnd())
                     End Using
                 End If
             Case "Licence Hash"
-                creationscript += My.Computer.FileSystem.CurrentDirectory.ToString + "\CreationScripts\create_licencehash.dat"
+                creationscript += My.Computer.FileSystem.CurrentDirectory + "\CreationScripts\create_licencehash.dat"
                 If File.Exists(creationscript) Then
                     Using reader As New StreamReader(creationscript)
                         autogenTable = createTable(reader.ReadToEnd())
                     End Using
                 End If
             Case "Logins History"
-                creationscript += My.Computer.FileSystem.CurrentDirectory.ToString + "\CreationScripts\create_loginshistory.dat"
+                creationscript += My.Computer.FileSystem.CurrentDirectory + "\CreationScripts\create_loginshistory.dat"
                 If File.Exists(creationscript) Then
                     Using reader As New StreamReader(creationscript)
                         autogenTable = createTable(reader.ReadToEnd())
                     End Using
                 End If
             Case "Logins ProCal"
-                creationscript += My.Computer.FileSystem.CurrentDirectory.ToString + "\CreationScripts\create_loginsprocal.dat"
+                creationscript += My.Computer.FileSystem.CurrentDirectory + "\CreationScripts\create_loginsprocal.dat"
                 If File.Exists(creationscript) Then
                     Using reader As New StreamReader(creationscript)
                         autogenTable = createTable(reader.ReadToEnd())
                     End Using
                 End If
             Case "Logins ProCal-Track"
-                creationscript += My.Computer.FileSystem.CurrentDirectory.ToString + "\CreationScripts\create_loginsprocaltrack.dat"
+                creationscript += My.Computer.FileSystem.CurrentDirectory + "\CreationScripts\create_loginsprocaltrack.dat"
                 If File.Exists(creationscript) Then
                     Using reader As New StreamReader(creationscript)
                         autogenTable = createTable(reader.ReadToEnd())
                     End Using
                 End If
             Case "Logins ProSales"
-                creationscript += My.Computer.FileSystem.CurrentDirectory.ToString + "\CreationScripts\create_loginsprosales.dat"
+                creationscript += My.Computer.FileSystem.CurrentDirectory + "\CreationScripts\create_loginsprosales.dat"
                 If File.Exists(creationscript) Then
                     Using reader As New StreamReader(creationscript)
                         autogenTable = createTable(reader.ReadToEnd())
                     End Using
                 End If
             Case "Reset Phrase"
-                creationscript += My.Computer.FileSystem.CurrentDirectory.ToString + "\CreationScripts\create_resetphrase.dat"
+                creationscript += My.Computer.FileSystem.CurrentDirectory + "\CreationScripts\create_resetphrase.dat"
                 If File.Exists(creationscript) Then
                     Using reader As New StreamReader(creationscript)
                         autogenTable = createTable(reader.ReadToEnd())
                     End Using
                 End If
             Case "Email Settings"
-                creationscript += My.Computer.FileSystem.CurrentDirectory.ToString + "\CreationScripts\create_settingsemail.dat"
+                creationscript += My.Computer.FileSystem.CurrentDirectory + "\CreationScripts\create_settingsemail.dat"
                 If File.Exists(creationscript) Then
                     Using reader As New StreamReader(creationscript)
                         autogenTable = createTable(reader.ReadToEnd())
                     End Using
                 End If
             Case "Software Licences"
-                creationscript += My.Computer.FileSystem.CurrentDirectory.ToString + "\CreationScripts\create_softwarelicences.dat"
+                creationscript += My.Computer.FileSystem.CurrentDirectory + "\CreationScripts\create_softwarelicences.dat"
                 If File.Exists(creationscript) Then
                     Using reader As New StreamReader(creationscript)
                         autogenTable = createTable(reader.ReadToEnd())
                     End Using
                 End If
             Case "Software Version"
-                creationscript += My.Computer.FileSystem.CurrentDirectory.ToString + "\CreationScripts\create_softwareversion.dat"
+                creationscript += My.Computer.FileSystem.CurrentDirectory + "\CreationScripts\create_softwareversion.dat"
                 If File.Exists(creationscript) Then
                     Using reader As New StreamReader(creationscript)
                         autogenTable = createTable(reader.ReadToEnd())
                     End Using
                 End If
             Case "Users"
-                creationscript += My.Computer.FileSystem.CurrentDirectory.ToString + "\CreationScripts\create_userdb.dat"
+                creationscript += My.Computer.FileSystem.CurrentDirectory + "\CreationScripts\create_userdb.dat"
                 If File.Exists(creationscript) Then
                     Using reader As New StreamReader(creationscript)
                         autogenTable = createTable(reader.ReadToEnd())
@@ -173,7 +173,7 @@ Module MainModule
                         createTable = False
                         ' The log name has minute resolution (errorLog_MM_dd_yyyy_HH_mm.txt).
                         ' AppendAllText adds to the file, so failures in the same minute share it.
-                        IO.File.AppendAllText(My.Computer.FileSystem.CurrentDirectory.ToString + "\errorLog_" + DateTime.Now.ToString("MM_dd_yyyy_HH_mm") + ".txt", creationtext + vbCrLf + ex.ToString)
+                        IO.File.AppendAllText(My.Computer.FileSystem.CurrentDirectory + "\errorLog_" + DateTime.Now.ToString("MM_dd_yyyy_HH_mm") + ".txt", creationtext + vbCrLf + ex.ToString)
                     End Try
                 End Using
             End If
@@ -225,7 +225,7 @@ Module MainModule
                     SaveLabInfo = True
                 Catch ex As Exception
                     SaveLabInfo = False
-                    IO.File.AppendAllText(My.Computer.FileSystem.CurrentDirectory.ToString + "\errorLog_" + DateTime.Now.ToString("MM_dd_yyyy_HH_mm") + ".txt", addsql + vbCrLf + ex.ToString)
+                    IO.File.AppendAllText(My.Computer.FileSystem.CurrentDirectory + "\errorLog_" + DateTime.Now.ToString("MM_dd_yyyy_HH_mm") + ".txt", addsql + vbCrLf + ex.ToString)
                 End Try
             End Using
             System.Threading.Thread.Sleep(1000)
