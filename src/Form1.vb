@@ -459,7 +459,7 @@ Public Class Form1
     End Sub
     Private Sub cmbSQlServers_KeyPress(sender As Object, e As KeyPressEventArgs) Handles cmbSQlServers.KeyPress
 
-        If e.KeyChar = Chr(13) Then
+        If e.KeyChar = ControlChars.Cr Then
             btnSelectSQL.PerformClick()
         End If
 
