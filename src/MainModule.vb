@@ -294,9 +294,7 @@ Module MainModule
             ' Only Nothing skips this. The properties default to String.Empty, so the call is
             ' still made for an empty string.
             If Me.InitialFolder IsNot Nothing Then
-                ' This must be IShellItem's IID, the same GUID as on the IShellItem interface
-                ' below.
-                Dim riid As New Guid("43826D1E-E718-42EE-BC55-A1E261C37BFE")
+                Dim riid As Guid = GetType(NativeMethods.IShellItem).GUID
                 Dim folderShellItem As NativeMethods.IShellItem = Nothing
 
                 If NativeMethods.SHCreateItemFromParsingName(Me.InitialFolder, IntPtr.Zero, riid, folderShellItem) = NativeMethods.S_OK Then
@@ -305,7 +303,7 @@ Module MainModule
             End If
 
             If Me.DefaultFolder IsNot Nothing Then
-                Dim riid As New Guid("43826D1E-E718-42EE-BC55-A1E261C37BFE")
+                Dim riid As Guid = GetType(NativeMethods.IShellItem).GUID
                 Dim folderShellItem As NativeMethods.IShellItem = Nothing
 
                 If NativeMethods.SHCreateItemFromParsingName(Me.DefaultFolder, IntPtr.Zero, riid, folderShellItem) = NativeMethods.S_OK Then
@@ -404,21 +402,14 @@ Module MainModule
 #End Region
 
 #Region "Constants"
-        ''' <summary>
-        ''' These are the shell's FOS_* flag values in decimal. For example, 33554432 = 0x2000000
-        ''' and 65536 = 0x10000.
-        ''' </summary>
-        Public Const FOS_PICKFOLDERS As UInteger = 32
-        Public Const FOS_FORCEFILESYSTEM As UInteger = 64
-        Public Const FOS_NOVALIDATE As UInteger = 256
-        Public Const FOS_NOTESTFILECREATE As UInteger = 65536
-        Public Const FOS_DONTADDTORECENT As UInteger = 33554432
+        Public Const FOS_PICKFOLDERS As UInteger = &H20UI
+        Public Const FOS_FORCEFILESYSTEM As UInteger = &H40UI
+        Public Const FOS_NOVALIDATE As UInteger = &H100UI
+        Public Const FOS_NOTESTFILECREATE As UInteger = &H10000UI
+        Public Const FOS_DONTADDTORECENT As UInteger = &H2000000UI
 
         Public Const S_OK As UInteger = 0
-        ''' <summary>
-        ''' This equals 0x80058000, the SIGDN_FILESYSPATH value.
-        ''' </summary>
-        Public Const SIGDN_FILESYSPATH As UInteger = 2147844096UI
+        Public Const SIGDN_FILESYSPATH As UInteger = &H80058000UI
 #End Region
 
 #Region "Interfaces"
